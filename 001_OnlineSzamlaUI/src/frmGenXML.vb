@@ -205,8 +205,7 @@ Public Class frmGenXML
         ' The taxpayer id is the first 8 characters, the VAT code is the 10th and the country code
         ' is the last 2. For "12345678-2-41" this gives "12345678", "2" and "41".
         SQLstring += "left(csadoszam,8) AS cstaxpayerid, substr(csadoszam,10,1) AS cstaxvatcode, right(csadoszam,2) as cstaxcountrycode,"
-        ' For the customer number the VAT code is read from the 9th character, not the 10th.
-        SQLstring += "left(cadoszam,8) AS cvtaxpayerid, substr(cadoszam,9,1) AS cvtaxvatcode, right(cadoszam,2) as cvtaxcountrycode, "
+        SQLstring += "left(cadoszam,8) AS cvtaxpayerid, substr(cadoszam,10,1) AS cvtaxvatcode, right(cadoszam,2) as cvtaxcountrycode, "
 
         ' The literal keeps its trailing space to match the stored "Ft " value. Any other currency
         ' text is passed through unchanged as the currency code.
@@ -645,7 +644,7 @@ Public Class frmGenXML
         ' becomes <InvoiceData>.
         XMLstring = XMLstring.Remove(XMLstring.IndexOf(" "), XMLstring.IndexOf(">") - XMLstring.IndexOf(" "))
 
-        Using connection As New SqlConnection("")
+        Using connection As SqlConnection = Me.Connection
             connection.Open()
             Using command = New SqlCommand
                 command.Connection = connection
@@ -707,7 +706,7 @@ Public Class frmGenXML
     ''' </summary>
     Public ReadOnly Property Connection() As SqlConnection
         Get
-            Dim newConnection = New SqlConnection("Data Source=dbserver.example\sqlexpress;Initial Catalog=szamladb;Integrated Security=True")
+            Dim newConnection = New SqlConnection(Utils.Settings.ConnectionString)
             Return newConnection
         End Get
     End Property

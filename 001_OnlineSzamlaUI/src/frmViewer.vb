@@ -232,8 +232,8 @@ Public Class frmViewer
 
         ' The two shared schemas are added before the chosen file so its references to their types
         ' resolve in Compile. They also become root nodes of their own in the loop below.
-        schemaset.Add(Nothing, "D:\a_anavszamla\osa_30\Schemas\common.xsd")
-        schemaset.Add(Nothing, "D:\a_anavszamla\osa_30\Schemas\invoiceBase.xsd")
+        schemaset.Add(Nothing, IO.Path.Combine(IO.Path.GetDirectoryName(OnlineSzamla.Utils.XSDFilePath), "common.xsd"))
+        schemaset.Add(Nothing, IO.Path.Combine(IO.Path.GetDirectoryName(OnlineSzamla.Utils.XSDFilePath), "invoiceBase.xsd"))
         schemaset.Add(Nothing, XSDFilename)
         schemaset.Compile()
 
