@@ -991,6 +991,7 @@ namespace teszt_c
       this.Check3rdButton.TabIndex = 24;
       this.Check3rdButton.Text = "3rd Check";
       this.Check3rdButton.UseVisualStyleBackColor = true;
+      this.Check3rdButton.Click += new System.EventHandler(this.Check3rdButton_Click);
       // 
       // CheckButton
       // 
