@@ -9,7 +9,9 @@ Public Class CalendarCell
     End Sub
 
     Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
-        MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+        ' Mono's text box cell puts a text box of its own in the picker's place; there the grid itself
+        ' sets the picker up.
+        If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
         Dim picker As CalendarEditingControl = CType(DataGridView.EditingControl, CalendarEditingControl)
         If TypeOf Value Is Date Then
             picker.Value = CDate(Value)

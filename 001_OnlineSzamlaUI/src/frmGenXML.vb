@@ -160,6 +160,8 @@ Public Class frmGenXML
 
         command = CMD("get_invoice_datas", CommandType.StoredProcedure, prms)
         Dim da As New SqlDataAdapter(command)
+        ' Fill appends rows to tables of the same names, so a second read would double the invoice.
+        ds.Tables.Clear()
 
         Try
             command.Connection.Open()
@@ -302,12 +304,63 @@ Public Class frmGenXML
         GeneralButton.Enabled = True
     End Sub
 
+    ''' <summary>
+    ''' Számlaadatok CSV-ből: szamla.csv, tetel.csv and afa.csv in datapath. The first line holds the
+    ''' column names, fields are separated by semicolons, and only the rows of the typed document
+    ''' number are kept.
+    ''' </summary>
     Private Sub GetCSVInvoice()
-
+        ds.Tables.Clear()
+        dtSzamla = ReadCSV("szamla.csv")
+        dtTetel = ReadCSV("tetel.csv")
+        dtAfa = ReadCSV("afa.csv")
+        ShowInvoiceTables()
     End Sub
 
-    Private Sub GetXMLInvoice()
+    Private Function ReadCSV(ByVal filename As String) As DataTable
+        Dim table As New DataTable(Path.GetFileNameWithoutExtension(filename))
+        Dim lines As String() = File.ReadAllLines(datapath & filename)
+        For Each name As String In lines(0).Split(";"c)
+            table.Columns.Add(name)
+        Next
+        For i As Integer = 1 To lines.Length - 1
+            Dim fields As String() = lines(i).Split(";"c)
+            If fields(table.Columns("csorszam").Ordinal) = TextBox2.Text.Trim() Then table.Rows.Add(fields)
+        Next
+        Return table
+    End Function
 
+    ''' <summary>
+    ''' Számlaadatok XML-ből: the DataSet file named after the document number in datapath (written by
+    ''' DataSet.WriteXml with its schema), holding the header, line and VAT tables in that order. With
+    ''' no such file the three tables stay empty.
+    ''' </summary>
+    Private Sub GetXMLInvoice()
+        Dim filename As String = datapath & TextBox2.Text.Trim().Replace("/", "_") & ".xml"
+        ds.Tables.Clear()
+        dtSzamla = New DataTable
+        dtTetel = New DataTable
+        dtAfa = New DataTable
+        If File.Exists(filename) Then
+            Dim read As New DataSet
+            read.ReadXml(filename)
+            dtSzamla = read.Tables(0).Copy()
+            dtTetel = read.Tables(1).Copy()
+            dtAfa = read.Tables(2).Copy()
+        End If
+        ShowInvoiceTables()
+    End Sub
+
+    Private Sub ShowInvoiceTables()
+        ds.Tables.Add(dtSzamla)
+        ds.Tables.Add(dtTetel)
+        ds.Tables.Add(dtAfa)
+
+        DataGridView1.DataSource = dtSzamla
+        DataGridView2.DataSource = dtTetel
+        DataGridView3.DataSource = dtAfa
+
+        GeneralButton.Enabled = True
     End Sub
 
     Private Sub TextBox2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBox2.TextChanged
