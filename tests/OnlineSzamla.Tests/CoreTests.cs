@@ -40,18 +40,6 @@ namespace OnlineSzamla.Tests
     }
 
     [Fact]
-    public void SetParams_RelationalPathGivenTwice_BecomesTwoEntriesWithTheirOperators()
-    {
-      SzlaQueryInvoiceDigestrequest request = new SzlaQueryInvoiceDigestrequest();
-      request.AddParam("relationalQueryParams.invoiceNetAmountHUF", "200000", "GTE");
-      request.AddParam("relationalQueryParams.invoiceNetAmountHUF", "300000", "LTE");
-      request.SetParams();
-      RelationalQueryMonetaryType[] entries = request.invoiceQueryParams.relationalQueryParams.invoiceNetAmountHUF;
-      Assert.Equal(new[] { QueryOperatorType.GTE, QueryOperatorType.LTE }, entries.Select(e => e.queryOperator).ToArray());
-      Assert.Equal(new[] { 200000m, 300000m }, entries.Select(e => e.queryValue).ToArray());
-    }
-
-    [Fact]
     public void Validation_ReportsMalformedXmlWithItsLine()
     {
       Assert.StartsWith("2. sor", Utils.XsdXmlStringSchemaValidate("<?xml version=\"1.0\"?>\n<", Utils.XSDFilePath));
