@@ -10,7 +10,6 @@ namespace OnlineSzamla
     public const string Common = "http://schemas.nav.gov.hu/NTCA/1.0/common";
     public const string Base = "http://schemas.nav.gov.hu/OSA/3.0/base";
     public const string Data = "http://schemas.nav.gov.hu/OSA/3.0/data";
-    public const string Annul = "http://schemas.nav.gov.hu/OSA/3.0/annul";
   }
 
   // The numeric values CREATE 0, MODIFY 1, STORNO 2 follow the combo boxes that are cast to this type.
