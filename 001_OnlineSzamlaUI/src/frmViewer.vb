@@ -564,7 +564,7 @@ Public Class frmViewer
 
     Private Sub NodeTörlésToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NodeTörlésToolStripMenuItem.Click
         If TreeView1.SelectedNode Is Nothing Then Exit Sub
-        TreeView1.Nodes.Remove(TreeView1.SelectedNode)
+        TreeView1.SelectedNode.Remove()
     End Sub
 
 #Region " Szótár generálás "

@@ -47,6 +47,27 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
+    Public Sub Viewer_NodeTorles_RemovesANestedNodeWithItsSubtree()
+        Using viewer As New OnlineSzamlaUI.frmViewer
+            viewer.Show()
+            Drive(Sub() Click(viewer, "ToolStripButton1_Click"), {SampleInvoice()})
+            Dim tree As TreeView = [Get](viewer, "TreeView1")
+            Dim before As List(Of String) = Nodes(tree.Nodes)
+            Dim gross As String = before.First(Function(n) n.Split("|"c)(0).Trim().EndsWith("\summaryGrossData")).Split("|"c)(0).Trim()
+            Dim node As TreeNode = tree.Nodes(0)
+            For Each name As String In gross.Split("\"c).Skip(1)
+                node = node.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = name)
+            Next
+            Dim parent As TreeNode = node.Parent
+            tree.SelectedNode = node
+
+            Click(viewer, "NodeTörlésToolStripMenuItem_Click")
+            Assert.Equal(before.Where(Function(n) Not n.StartsWith(gross)), Nodes(tree.Nodes))
+            Assert.Same(tree, parent.TreeView)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Viewer_DictionaryFromInvoiceNode_SavedAndLoadedServesTheGenerator()
         Dim sample As New DataSet
         sample.ReadXml(Folder & "InvoiceDefs/alap_dict.xml")
