@@ -107,7 +107,8 @@ Public Class frmViewer
             For x = 0 To xNodeList.Count - 1
                 xNode = xmlNode.ChildNodes(x)
                 treeNode.Nodes.Add(New TreeNode(xNode.Name))
-                tNode = treeNode.Nodes(x)
+                ' The node just added is the last one: leaves added before it have been removed.
+                tNode = treeNode.Nodes(treeNode.Nodes.Count - 1)
                 addTreeNode(xNode, tNode)
             Next
 
@@ -313,7 +314,7 @@ Public Class frmViewer
                 tnElement.Tag = getAnnotation(elem.Annotation)
                 tnElement.ToolTipText = tnElement.Tag
             End If
-            Dim xsr As XmlSchemaSimpleTypeRestriction = SimpleElement.Content
+            Dim xsr As XmlSchemaSimpleTypeRestriction = TryCast(SimpleElement.Content, XmlSchemaSimpleTypeRestriction)
             If Not xsr Is Nothing Then
                 ' With a built-in base, the restriction names anySimpleType. The datatype's class
                 ' name is then used instead, so Datatype_string shows as "[string]".
@@ -388,7 +389,7 @@ Public Class frmViewer
     ''' </summary>
     Private Function getAnnotation(ByVal Annotation As XmlSchemaAnnotation) As String
         Dim sResult As String = String.Empty
-        For Each doc As XmlSchemaDocumentation In Annotation.Items
+        For Each doc As XmlSchemaDocumentation In Annotation.Items.OfType(Of XmlSchemaDocumentation)()
             For Each un As XmlNode In doc.Markup
                 sResult &= un.InnerText & vbCrLf
             Next
@@ -509,7 +510,7 @@ Public Class frmViewer
             End If
         Else
 
-            If System.IO.File.Exists(Application.StartupPath & "\InvoiceDefs\ISzotar.xsd") OrElse System.IO.File.Exists(Application.StartupPath & "\InvoiceDefs\ISzotar.xsd") Then
+            If System.IO.File.Exists(Application.StartupPath & "\InvoiceDefs\ISzotar.xsd") OrElse System.IO.File.Exists(Application.StartupPath & "\InvoiceDefs\ISzotar.xml") Then
                 If MessageBox.Show("Felülírja a mentett szótár adatokat?", "", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.No Then
                     Exit Sub
                 End If
@@ -605,7 +606,7 @@ Public Class frmViewer
             ' Drops the " : value" part that addTreeNode puts on labels, so leaves that differ
             ' only in value fold into one row.
             If nodepath.IndexOf(" : ") > 0 Then
-                nodepath = Strings.Left(nodepath, nodepath.IndexOf(" : ") + 1)
+                nodepath = Strings.Left(nodepath, nodepath.IndexOf(" : "))
             End If
 
             Dim dup As Boolean = (From c As System.Data.DataRow In dt Where c.Field(Of String)("QualifyedPath").Equals(nodepath)).Count > 0

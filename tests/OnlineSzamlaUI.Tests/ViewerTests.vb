@@ -47,6 +47,24 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
+    Public Sub Viewer_ShowsEmptyElementsListTypesAndAppinfo()
+        Dim folder As String = NewFolder()
+        IO.File.WriteAllText(folder & "mixed.xml", "<InvoiceData><a/><b>1</b></InvoiceData>")
+        IO.File.WriteAllText(folder & "list.xsd", "<xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema"" targetNamespace=""urn:proba""><xs:element name=""codes"">" &
+            "<xs:annotation><xs:appinfo>belső</xs:appinfo><xs:documentation>Kódok</xs:documentation></xs:annotation>" &
+            "<xs:simpleType><xs:list itemType=""xs:string""/></xs:simpleType></xs:element></xs:schema>")
+        Using viewer As New OnlineSzamlaUI.frmViewer
+            viewer.Show()
+            Dim tree As TreeView = [Get](viewer, "TreeView1")
+            Assert.Empty(Drive(Sub() Click(viewer, "ToolStripButton1_Click"), {folder & "mixed.xml"}))
+            Assert.Equal({"InvoiceData : <a /> | ", "InvoiceData : <a />\b : 1 | "}, Nodes(tree.Nodes))
+
+            viewer.XSDTreeDisplay(folder & "list.xsd")
+            Assert.Contains("list.xsd\codes | Kódok" & vbCrLf, Nodes(tree.Nodes))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Viewer_NodeTorles_RemovesANestedNodeWithItsSubtree()
         Using viewer As New OnlineSzamlaUI.frmViewer
             viewer.Show()
