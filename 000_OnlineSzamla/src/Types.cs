@@ -20,6 +20,8 @@ namespace OnlineSzamla
   [XmlType(Namespace = Ns.Common)]
   public enum FunctionCodeType { OK, ERROR }
   public enum PaymentMethodType { TRANSFER, CASH, CARD, VOUCHER, OTHER }
+  public enum InvoiceCategoryType { NORMAL, SIMPLIFIED, AGGREGATE }
+  public enum InvoiceAppearanceType { PAPER, ELECTRONIC, EDI, UNKNOWN }
   public enum InvoiceStatusType { RECEIVED, PROCESSING, SAVED, DONE, ABORTED }
 
   [XmlType(Namespace = Ns.Common)]

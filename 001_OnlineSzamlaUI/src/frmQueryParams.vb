@@ -53,7 +53,7 @@ Public Class frmQueryParams
             params.Add(New OnlineSzamla.Param With {.Name = "Az adatszolgáltatás forrása", .Type = OnlineSzamla.Emuns.AnswerType.integer, .XMLname = "queryParams.source", .SimpleType = "SourceType"})
             params.Add(New OnlineSzamla.Param With {.Name = "A számlateljesítés intervallum kezdete", .Type = OnlineSzamla.Emuns.AnswerType.datetime, .XMLname = "queryParams.invoiceDeliveryGreaterThan"})
             params.Add(New OnlineSzamla.Param With {.Name = "A számlateljesítés intervallum vége", .Type = OnlineSzamla.Emuns.AnswerType.datetime, .XMLname = "queryParams.invoiceDeliveryLessThan"})
-            params.Add(New OnlineSzamla.Param With {.Name = "A számla pénzneme", .Type = OnlineSzamla.Emuns.AnswerType.enums, .XMLname = "queryParams.currency", .SimpleType = "data:CurrencyType"})
+            params.Add(New OnlineSzamla.Param With {.Name = "A számla pénzneme", .Type = OnlineSzamla.Emuns.AnswerType.text, .XMLname = "queryParams.currency", .SimpleType = "data:CurrencyType"})
             params.Add(New OnlineSzamla.Param With {.Name = "Számla nettó összege nagyobb, mint", .Type = OnlineSzamla.Emuns.AnswerType.integer, .XMLname = "queryParams.invoiceNetAmountGreaterThan", .SimpleType = "data:MonetaryType"})
             params.Add(New OnlineSzamla.Param With {.Name = "Számla nettó összege kisebb, mint", .Type = OnlineSzamla.Emuns.AnswerType.integer, .XMLname = "queryParams.invoiceNetAmountLessThan", .SimpleType = "data:MonetaryType"})
             params.Add(New OnlineSzamla.Param With {.Name = "A számla forint alapú ÁFA összege nagyobb, mint", .Type = OnlineSzamla.Emuns.AnswerType.integer, .XMLname = "queryParams.invoiceVatAmountHUFGreaterThan", .SimpleType = "data:MonetaryType"})
@@ -119,7 +119,7 @@ Public Class frmQueryParams
     ''' Only the text cell uses answerValue. A boolean cell starts False and a datetime cell starts
     ''' at the current time. Integer conditions fall to the text cell, so page shows 1.
     ''' </summary>
-    Private Function CreateAnswerCell(ByVal answerType As Emuns.AnswerType, ByVal answerValue As Object) As DataGridViewCell
+    Private Function CreateAnswerCell(ByVal answerType As Emuns.AnswerType, ByVal answerValue As Object, Optional ByVal simpleType As String = Nothing) As DataGridViewCell
         Dim answerCell As DataGridViewCell
         Select Case answerType
             Case OnlineSzamla.Emuns.AnswerType.[boolean]
@@ -134,9 +134,9 @@ Public Class frmQueryParams
                 answerCell = b
             Case OnlineSzamla.Emuns.AnswerType.enums
                 answerCell = New DataGridViewComboBoxCell
-                ' Enum choices are always the SourceType names; the param's SimpleType is not read
-                ' here.
-                DirectCast(answerCell, DataGridViewComboBoxCell).Items.AddRange([Enum].GetNames(GetType(OnlineSzamla.SourceType)))
+                ' The choices are the names of the core's enum that the param's SimpleType names:
+                ' "data:PaymentMethodType" offers TRANSFER, CASH, CARD, VOUCHER and OTHER.
+                DirectCast(answerCell, DataGridViewComboBoxCell).Items.AddRange([Enum].GetNames(GetType(OnlineSzamla.SourceType).Assembly.GetType("OnlineSzamla." & simpleType.Substring(simpleType.IndexOf(":") + 1))))
             Case OnlineSzamla.Emuns.AnswerType.datetime
                 answerCell = New CalendarCell
                 answerCell.ValueType = GetType(Date)
@@ -164,13 +164,13 @@ Public Class frmQueryParams
     ''' <summary>
     ''' Cell order must match the column order: the question goes to feltetel, the answer to ertek.
     ''' </summary>
-    Private Sub AddRow(ByVal question As String, ByVal answerType As OnlineSzamla.Emuns.AnswerType, ByVal answerValue As Object)
+    Private Sub AddRow(ByVal question As String, ByVal answerType As OnlineSzamla.Emuns.AnswerType, ByVal answerValue As Object, Optional ByVal simpleType As String = Nothing)
         ' construct a row to add to the DataGridView control
         Dim row As New DataGridViewRow
         ' create the question cell
         row.Cells.Add(CreateQuestionCell(question))
         ' create the answer cell
-        row.Cells.Add(CreateAnswerCell(answerType, answerValue))
+        row.Cells.Add(CreateAnswerCell(answerType, answerValue, simpleType))
 
         ' add the row to the DataGridView control
         DataGridView1.Rows.Add(row)
@@ -184,7 +184,7 @@ Public Class frmQueryParams
         For Each dgv As DataGridViewRow In DataGridView1.Rows
             If dgv.Cells("feltetel").Value.ToString = CType(ComboBox1.SelectedItem, OnlineSzamla.Param).Name Then Exit Sub
         Next
-        AddRow(CType(ComboBox1.SelectedItem, OnlineSzamla.Param).Name, CType(ComboBox1.SelectedItem, OnlineSzamla.Param).Type, CType(ComboBox1.SelectedItem, OnlineSzamla.Param).Value)
+        AddRow(CType(ComboBox1.SelectedItem, OnlineSzamla.Param).Name, CType(ComboBox1.SelectedItem, OnlineSzamla.Param).Type, CType(ComboBox1.SelectedItem, OnlineSzamla.Param).Value, CType(ComboBox1.SelectedItem, OnlineSzamla.Param).SimpleType)
 
     End Sub
 

@@ -190,6 +190,18 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
+    Public Sub QueryParams_EnumConditionOffersItsOwnValues()
+        Using query As New OnlineSzamlaUI.frmQueryParams
+            query.Show()
+            CType([Get](query, "RadioButton2"), RadioButton).Checked = True
+            CType([Get](query, "ComboBox1"), ComboBox).SelectedValue = "queryParams.paymentMethod"
+            Click(query, "Button1_Click")
+            Dim grid As DataGridView = [Get](query, "DataGridView1")
+            Assert.Equal({"TRANSFER", "CASH", "CARD", "VOUCHER", "OTHER"}, CType(grid.Rows(3).Cells(1), DataGridViewComboBoxCell).Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FileViewer_ShowsTheFile()
         Dim file As String = SampleInvoice()
         OnlineSzamla.UIUtils.FileViewer(file)
