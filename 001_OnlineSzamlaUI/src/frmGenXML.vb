@@ -132,6 +132,8 @@ Public Class frmGenXML
 
         Dim command As SqlCommand = CMD(SQLstring, CommandType.Text, {New SqlParameter("@csorszam", TextBox2.Text.ToString.Trim())})
 
+        ' An unknown number keeps id 0, so no earlier or other invoice is read for it.
+        m_id = 0
         Try
             command = CMD(SQLstring, CommandType.Text, {New SqlParameter("@csorszam", TextBox2.Text.ToString.Trim())})
             command.Connection.Open()
@@ -146,10 +148,6 @@ Public Class frmGenXML
             Catch ex As Exception
             End Try
         End Try
-
-        If (m_id = 0) Then
-            m_id = 22
-        End If
 
         Dim prms(1) As SqlParameter
         prms(0) = New SqlParameter("@id", SqlDbType.Int)
@@ -168,6 +166,7 @@ Public Class frmGenXML
             da.Fill(ds)
         Catch ex As Exception
             MessageBox.Show("Message: " & ex.Message & vbNewLine & "Error Source: " & ex.Source & vbNewLine & "Location: " & ex.TargetSite.ToString() & vbNewLine & "Error Stack Trace: " & ex.StackTrace, "Exception Information", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
         Finally
             Try
                 command.Connection.Close()
@@ -301,7 +300,6 @@ Public Class frmGenXML
         DataGridView3.DataSource = dtAfa
 
         GeneralButton.Enabled = SzotarComboBox.Items.Count > 0
-        GeneralButton.Enabled = True
     End Sub
 
     ''' <summary>
@@ -360,7 +358,7 @@ Public Class frmGenXML
         DataGridView2.DataSource = dtTetel
         DataGridView3.DataSource = dtAfa
 
-        GeneralButton.Enabled = True
+        GeneralButton.Enabled = SzotarComboBox.Items.Count > 0
     End Sub
 
     Private Sub TextBox2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBox2.TextChanged
@@ -373,7 +371,6 @@ Public Class frmGenXML
     ''' </summary>
     Private Sub BeolvasButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeolvasButton.Click
         GeneralButton.Enabled = SzotarComboBox.Items.Count > 0
-        GeneralButton.Enabled = True
 
         Select Case (datasourcecombobox.SelectedIndex)
             Case 0
@@ -649,7 +646,7 @@ Public Class frmGenXML
             End If
 
             ' a válasz feldolgozása
-            Dim response As InvoiceDataResultType = szlaClass.InvoiceData.invoiceDataResult
+            Dim response As InvoiceDataResultType = szlaClass.InvoiceData?.invoiceDataResult
             If response IsNot Nothing Then
                 Dim [cstr] As CStringItem() = {New CStringItem(response.auditData.insCusUser), New CStringItem(response.auditData.insdate),
                                              New CStringItem(response.auditData.transactionId), New CStringItem(System.Enum.GetName(GetType(SourceType), response.auditData.source))}
@@ -688,14 +685,15 @@ Public Class frmGenXML
         Dim szamla_id As Integer = 0
 
         ' This strips the XML declaration, keeping only what follows the first "?>".
-        If XMLstring.IndexOf("?>") <> 0 Then
+        If XMLstring.IndexOf("?>") >= 0 Then
             XMLstring = XMLstring.Substring(XMLstring.IndexOf("?>") + 2).Trim
         End If
 
-        ' This removes the text from the first space up to the first '>', which drops the root
-        ' element's attributes when the root tag comes first. For example, <InvoiceData xmlns="x">
-        ' becomes <InvoiceData>.
-        XMLstring = XMLstring.Remove(XMLstring.IndexOf(" "), XMLstring.IndexOf(">") - XMLstring.IndexOf(" "))
+        ' This removes the text from the first space of the first tag up to its '>', which drops the
+        ' root element's attributes when the root tag comes first. For example, <InvoiceData xmlns="x">
+        ' becomes <InvoiceData>, and a first tag without a space stays as it is.
+        Dim space As Integer = XMLstring.IndexOf(" ", 0, XMLstring.IndexOf(">"))
+        If space >= 0 Then XMLstring = XMLstring.Remove(space, XMLstring.IndexOf(">") - space)
 
         Using connection As SqlConnection = Me.Connection
             connection.Open()

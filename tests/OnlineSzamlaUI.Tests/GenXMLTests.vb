@@ -79,13 +79,17 @@ Public Class GenXMLTests
         Dim number As String = "MENTES-" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Using form As OnlineSzamlaUI.frmGenXML = Open("SZ-2026-0001", 0)
             form.SaveXML("<?xml version=""1.0"" encoding=""UTF-8""?>" & vbLf & "<InvoiceData xmlns=""http://schemas.nav.gov.hu/OSA/3.0/data""><invoiceNumber>" & number & "</invoiceNumber></InvoiceData>", "CREATE", "OK")
+            ' Text without a declaration and without a space is stored as it is.
+            form.SaveXML("<InvoiceData><invoiceNumber>" & number & "</invoiceNumber></InvoiceData>", "MODIFY", "OK")
 
             Using connection As SqlClient.SqlConnection = form.Connection, command As New SqlClient.SqlCommand("select operation, result, direction, xmlstring from navxml where xmlstring like @number", connection)
                 command.Parameters.AddWithValue("@number", "%" & number & "%")
                 connection.Open()
                 Using reader As SqlClient.SqlDataReader = command.ExecuteReader()
-                    Assert.True(reader.Read())
-                    Assert.Equal({"CREATE", "OK", "O", "<InvoiceData><invoiceNumber>" & number & "</invoiceNumber></InvoiceData>"}, Enumerable.Range(0, 4).Select(Function(i) reader.GetString(i)))
+                    For Each operation As String In {"CREATE", "MODIFY"}
+                        Assert.True(reader.Read())
+                        Assert.Equal({operation, "OK", "O", "<InvoiceData><invoiceNumber>" & number & "</invoiceNumber></InvoiceData>"}, Enumerable.Range(0, 4).Select(Function(i) reader.GetString(i)))
+                    Next
                     Assert.False(reader.Read())
                 End Using
             End Using
