@@ -392,7 +392,7 @@ namespace teszt_c
       {
         XDocument t = XDocument.Parse(request.response);
         richTextBox2.Text = t.ToString();
-        textBox2.Text = request.CheckInvoice.result.message;
+        textBox2.Text = request.CheckInvoice.result.message ?? textBox2.Text;
         if (request.isFoundInvoice)
         {
           MessageBox.Show("Beküldött számla");
@@ -570,7 +570,7 @@ namespace teszt_c
           if (request.InvoiceStatus.result.message != null) textBox2.Text = request.InvoiceStatus.result.message;
           if (request.InvoiceStatus.processingResults != null)
           {
-            textBox2.Text = request.InvoiceStatus.result.message;
+            textBox2.Text = request.InvoiceStatus.result.message ?? textBox2.Text;
             dataGridView1.DataSource = request.getProcessingResultArray();
           }
         }
@@ -616,7 +616,7 @@ namespace teszt_c
       {
         XDocument t = XDocument.Parse(request.response);
         richTextBox2.Text = t.ToString();
-        textBox2.Text = request.TaxPayer.result.message;
+        textBox2.Text = request.TaxPayer.result.message ?? textBox2.Text;
         // The grid is filled only for a valid tax number. An invalid one only shows a message.
         if (request.isValidTaxpayer)
         {
