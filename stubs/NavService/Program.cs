@@ -48,7 +48,7 @@ static class Program
         if (!baseAddress.EndsWith('/')) baseAddress += "/";
         DataFile = XElement.Load(Path.Combine(dir, "data.xml"));
         Schemas.XmlResolver = new XmlUrlResolver();   // resolves the imports of common.xsd and invoiceBase.xsd beside it
-        Schemas.Add(null, Path.GetFullPath(Path.Combine(dir, "..", "..", "000_OnlineSzamla", "src", "Schemas", "invoiceData.xsd")));
+        Schemas.Add(null, Path.GetFullPath(Path.Combine(dir, "..", "..", "OnlineSzamla", "src", "Schemas", "invoiceData.xsd")));
         Schemas.Compile();
         var basePath = new Uri(baseAddress).AbsolutePath;
         var listener = new HttpListener();

@@ -62,7 +62,7 @@ namespace OnlineSzamla.Tests
   /// <summary>Sample invoices of the program, under invoice numbers of the test's own.</summary>
   static class Samples
   {
-    public static readonly string Folder = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../002_tesztc/samples"));
+    public static readonly string Folder = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../teszt_c/samples"));
 
     /// <summary>Writes the sample file into a new folder, each text of the pairs (from, to) replaced.</summary>
     public static string Write(string sample, params string[] pairs)
