@@ -130,12 +130,11 @@ Public Class frmGenXML
 
         SQLstring = "Select id from szamla where csorszam = @csorszam"
 
-        Dim command As SqlCommand = CMD(SQLstring, CommandType.Text, {New SqlParameter("@csorszam", TextBox2.Text.ToString.Trim())})
+        Dim command As SqlCommand = CMD(SQLstring, CommandType.Text, {New SqlParameter("@csorszam", TextBox2.Text.Trim())})
 
         ' An unknown number keeps id 0, so no earlier or other invoice is read for it.
         m_id = 0
         Try
-            command = CMD(SQLstring, CommandType.Text, {New SqlParameter("@csorszam", TextBox2.Text.ToString.Trim())})
             command.Connection.Open()
             If (command.ExecuteScalar IsNot Nothing) Then
                 m_id = command.ExecuteScalar
@@ -154,7 +153,7 @@ Public Class frmGenXML
         prms(0).Value = m_id
 
         prms(1) = New SqlParameter("@szamlaszam", SqlDbType.VarChar)
-        prms(1).Value = TextBox2.Text.ToString.Trim()
+        prms(1).Value = TextBox2.Text.Trim()
 
         command = CMD("get_invoice_datas", CommandType.StoredProcedure, prms)
         Dim da As New SqlDataAdapter(command)
@@ -199,7 +198,6 @@ Public Class frmGenXML
         dtSzamla = New DataTable
         dtTetel = New DataTable
         dtAfa = New DataTable
-        Dim ordernumber = csorszam
 
         Dim SQLstring As String = String.Empty
         SQLstring = "select szamla.*, sajat.* , "
@@ -226,7 +224,7 @@ Public Class frmGenXML
         SQLstring += "  where szamla.csorszam = ?"
 
         Dim VFPCommand As New OleDbCommand(SQLstring, VFPConnection)
-        VFPCommand.Parameters.AddWithValue("csorszam", ordernumber.ToString)
+        VFPCommand.Parameters.AddWithValue("csorszam", csorszam)
 
         ' Create a OleDbDataAdapter.
         Dim DataAdapter As OleDbDataAdapter
@@ -253,7 +251,7 @@ Public Class frmGenXML
 
         ' Bind the DataAdapter to a SELECT command.
         VFPCommand = New OleDbCommand(SQLstring, VFPConnection)
-        VFPCommand.Parameters.AddWithValue("csorszam", ordernumber.ToString)
+        VFPCommand.Parameters.AddWithValue("csorszam", csorszam)
         DataAdapter.SelectCommand = VFPCommand
 
         ' Fill the DataTable.
@@ -286,7 +284,7 @@ Public Class frmGenXML
         SQLstring += " GROUP BY tetel.csorszam, afakulcs.navid, afakulcs. kulcs, afakulcs.megnevezes "
 
         VFPCommand = New OleDbCommand(SQLstring, VFPConnection)
-        VFPCommand.Parameters.AddWithValue("csorszam", ordernumber.ToString)
+        VFPCommand.Parameters.AddWithValue("csorszam", csorszam)
         DataAdapter.SelectCommand = VFPCommand
         DataAdapter.Fill(dtAfa)
 
@@ -372,12 +370,12 @@ Public Class frmGenXML
     Private Sub BeolvasButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeolvasButton.Click
         GeneralButton.Enabled = SzotarComboBox.Items.Count > 0
 
-        Select Case (datasourcecombobox.SelectedIndex)
-            Case 0
+        Select Case (DataSourceComboBox.SelectedIndex)
+            Case InvoiceDataSourceType.MSSQL
                 GetSQLInvoice()
-            Case 1
+            Case InvoiceDataSourceType.VFP
                 GetVFPInvoice(TextBox2.Text)
-            Case 2
+            Case InvoiceDataSourceType.CSV
                 GetCSVInvoice()
             Case Else
                 GetXMLInvoice()
@@ -468,7 +466,7 @@ Public Class frmGenXML
         End If
     End Sub
 
-    Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles EllenorButton.Click
+    Private Sub EllenorButton_Click(sender As System.Object, e As System.EventArgs) Handles EllenorButton.Click
         Dim valstring As String = OnlineSzamla.Utils.XsdXmlStringSchemaValidate(RichTextBox2.Text, Utils.XSDFilePath)
 
         ' The validator returns exactly "XML OK" on success. Any other text is treated as an error
@@ -486,7 +484,7 @@ Public Class frmGenXML
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles KuldesButton.Click
+    Private Sub KuldesButton_Click(sender As System.Object, e As System.EventArgs) Handles KuldesButton.Click
         If Not TabControl1.TabPages.Contains(TabPage3) Then
             TabControl1.TabPages.Add(TabPage3)
         End If
@@ -513,7 +511,7 @@ Public Class frmGenXML
         End If
 
         Dim szlaClass As New OnlineSzamla.SzlaManageInvoiceRequest
-        szlaClass.AddSzamlaXML(XMLstring, operation)
+        szlaClass.AddSzamlaXML(XMLString, operation)
 
         szlaClass.exchangeToken = strToken
         str = szlaClass.GenXML()
@@ -522,14 +520,12 @@ Public Class frmGenXML
         szlaClass.Send(str) ' A számla beküldés
 
         If Not String.IsNullOrEmpty(szlaClass.response) Then
-            Dim xmlTmp As XDocument = XDocument.Parse(szlaClass.response)
-            RichTextBox4.Text = xmlTmp.ToString ' XML parsolása és formázása!
+            RichTextBox4.Text = XDocument.Parse(szlaClass.response).ToString ' XML parsolása és formázása!
             ' The transaction id is placed in TextBox1 so that the Status button can query it.
             TextBox1.Text = szlaClass.Transaction.transactionId
 
         Else
-            Dim xmlTmp As XDocument = XDocument.Parse(szlaClass.errorresponse)
-            RichTextBox4.Text = xmlTmp.ToString ' XML parsolása és formázása!
+            RichTextBox4.Text = XDocument.Parse(szlaClass.errorresponse).ToString ' XML parsolása és formázása!
         End If
 
     End Sub
@@ -600,11 +596,11 @@ Public Class frmGenXML
             xml = XDocument.Parse(szlaClass.response)
             RichTextBox4.Text = xml.ToString
 
-            Dim [cstr] As CStringItem() = {New CStringItem(szlaClass.decodedExchangeToken)}
+            Dim cStringItems As CStringItem() = {New CStringItem(szlaClass.decodedExchangeToken)}
 
             ' The token replaces whatever DataGridView1 showed before, including the invoice
             ' header.
-            DataGridView1.DataSource = [cstr]
+            DataGridView1.DataSource = cStringItems
             Return szlaClass.decodedExchangeToken
         Else
             xml = XDocument.Parse(szlaClass.errorresponse)
@@ -613,7 +609,7 @@ Public Class frmGenXML
         End If
     End Function
 
-    Private Sub QueryInvoiceadata()
+    Private Sub QueryInvoiceData()
         Dim szlaClass As New SzlaQueryInvoiceDataRequest
         Dim direction As InvoiceDirectionType = InvoiceDirectionType.OUTBOUND
         Dim strXML As String
@@ -629,7 +625,6 @@ Public Class frmGenXML
         RichTextBox3.Text = xml.ToString
 
         ' A számlaadat lekérdezése
-        szlaClass.Send(strXML)
         szlaClass.Send(strXML)
 
         If Not String.IsNullOrEmpty(szlaClass.response) Then
@@ -648,9 +643,9 @@ Public Class frmGenXML
             ' a válasz feldolgozása
             Dim response As InvoiceDataResultType = szlaClass.InvoiceData?.invoiceDataResult
             If response IsNot Nothing Then
-                Dim [cstr] As CStringItem() = {New CStringItem(response.auditData.insCusUser), New CStringItem(response.auditData.insdate),
+                Dim cStringItems As CStringItem() = {New CStringItem(response.auditData.insCusUser), New CStringItem(response.auditData.insdate),
                                              New CStringItem(response.auditData.transactionId), New CStringItem(System.Enum.GetName(GetType(SourceType), response.auditData.source))}
-                DataGridView1.DataSource = [cstr]
+                DataGridView1.DataSource = cStringItems
             End If
         Else
             xml = XDocument.Parse(szlaClass.errorresponse)
@@ -674,7 +669,7 @@ Public Class frmGenXML
         End If
 
         TabControl1.SelectedTab = TabPage3
-        QueryInvoiceadata()
+        QueryInvoiceData()
         StatusButton.Enabled = True
     End Sub
 
@@ -757,8 +752,7 @@ Public Class frmGenXML
     ''' </summary>
     Public ReadOnly Property Connection() As SqlConnection
         Get
-            Dim newConnection = New SqlConnection(Utils.Settings.ConnectionString)
-            Return newConnection
+            Return New SqlConnection(Utils.Settings.ConnectionString)
         End Get
     End Property
 End Class

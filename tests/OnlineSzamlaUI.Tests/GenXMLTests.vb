@@ -38,7 +38,7 @@ Public Class GenXMLTests
                 Dim xml As String = Text(form, "RichTextBox2")
                 Assert.Contains("<invoiceNumber>SZ-2026-0001</invoiceNumber>", xml)
                 Assert.Equal(3, xml.Split({"<line>"}, StringSplitOptions.None).Length)
-                Assert.Equal({"XML OK"}, Drive(Sub() Click(form, "Button3_Click")))
+                Assert.Equal({"XML OK"}, Drive(Sub() Click(form, "EllenorButton_Click")))
             Next
         End Using
     End Sub
@@ -60,9 +60,9 @@ Public Class GenXMLTests
         Using form As Form = Open("SZ-2026-0001", 3)
             Click(form, "BeolvasButton_Click")
             Click(form, "GeneralButton_Click")
-            Assert.Equal({"XML OK"}, Drive(Sub() Click(form, "Button3_Click")))
+            Assert.Equal({"XML OK"}, Drive(Sub() Click(form, "EllenorButton_Click")))
 
-            Click(form, "Button1_Click")
+            Click(form, "KuldesButton_Click")
             Assert.Contains("<transactionId>" & Text(form, "TextBox1") & "</transactionId>", Text(form, "RichTextBox4"))
             Click(form, "StatusButton_Click")
             Assert.Contains("<invoiceStatus>DONE</invoiceStatus>", Text(form, "RichTextBox4"))
