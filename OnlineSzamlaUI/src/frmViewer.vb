@@ -64,8 +64,7 @@ Public Class frmViewer
                 TreeView1.Nodes.Clear()
                 TreeView1.Nodes.Add(New TreeNode(doc.DocumentElement.Name))
 
-                Dim tNode As TreeNode = New TreeNode()
-                tNode = TreeView1.Nodes(0)
+                Dim tNode As TreeNode = TreeView1.Nodes(0)
 
                 addTreeNode(doc.DocumentElement, tNode)
             End If
@@ -403,7 +402,7 @@ Public Class frmViewer
             If o.GetType Is GetType(XmlSchemaEnumerationFacet) Then
                 sResult &= CType(o, XmlSchemaEnumerationFacet).Value & vbCrLf
             Else
-                sResult &= CType(o, XmlSchemaFacet).GetType().Name.Replace("XmlSchema", "").Replace("Facet", "") & ":"
+                sResult &= o.GetType().Name.Replace("XmlSchema", "").Replace("Facet", "") & ":"
                 sResult &= CType(o, XmlSchemaFacet).Value.ToString & vbCrLf
             End If
         Next
@@ -415,7 +414,7 @@ Public Class frmViewer
     ''' processing-instruction and entity nodes therefore keep their plain node name as the label,
     ''' such as #text. Attributes are added before child nodes.
     ''' </summary>
-    Private Function ConvertXmlNodeToTreeNode(ByVal xmlNode As XmlNode, ByVal treenodes As TreeNodeCollection)
+    Private Sub ConvertXmlNodeToTreeNode(ByVal xmlNode As XmlNode, ByVal treenodes As TreeNodeCollection)
 
         Dim tnode As TreeNode
 
@@ -447,7 +446,7 @@ Public Class frmViewer
         For Each xNode As XmlNode In xmlNode.ChildNodes
             ConvertXmlNodeToTreeNode(xNode, tnode.Nodes)
         Next
-    End Function
+    End Sub
 
 
     ''' <summary>
@@ -521,7 +520,7 @@ Public Class frmViewer
             If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 ' The schema is written next to the data file with .xsd in place of every ".xml"
                 ' in the path, so a.xml gets a.xsd.
-                dt.WriteXmlSchema(SaveFileDialog1.FileName.ToString.Replace(".xml", ".xsd"), True)
+                dt.WriteXmlSchema(SaveFileDialog1.FileName.Replace(".xml", ".xsd"), True)
                 dt.WriteXml(SaveFileDialog1.FileName, True)
             End If
         End If
@@ -532,17 +531,16 @@ Public Class frmViewer
             Dim p As New Point(e.X, e.Y)
             Dim n As TreeNode = TreeView1.GetNodeAt(p)
             If Not n Is Nothing Then
-                ' Items 0 to 2 are copy, generate and the separator below them. They are hidden
-                ' for leaves and for schema-file root nodes. This relies on the item order set in
-                ' the designer.
+                ' Copy, generate and the separator below them are hidden for leaves and for
+                ' schema-file root nodes.
                 If n.Text.ToLower.Contains(".xsd") OrElse n.GetNodeCount(False) = 0 Then
-                    ContextMenuStrip1.Items(0).Visible = False
-                    ContextMenuStrip1.Items(1).Visible = False
-                    ContextMenuStrip1.Items(2).Visible = False
+                    NodeMásolásToolStripMenuItem.Visible = False
+                    SzótárGenerálásToolStripMenuItem.Visible = False
+                    ToolStripSeparator2.Visible = False
                 Else
-                    ContextMenuStrip1.Items(0).Visible = True
-                    ContextMenuStrip1.Items(1).Visible = True
-                    ContextMenuStrip1.Items(2).Visible = True
+                    NodeMásolásToolStripMenuItem.Visible = True
+                    SzótárGenerálásToolStripMenuItem.Visible = True
+                    ToolStripSeparator2.Visible = True
                 End If
                 m_OldSelectNode = TreeView1.SelectedNode
                 ' Selecting the clicked node is what makes the menu handlers act on it, because
