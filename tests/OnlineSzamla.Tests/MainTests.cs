@@ -162,7 +162,7 @@ namespace OnlineSzamla.Tests
     {
       Forms.Get<DateTimePicker>(main, "TolDateTimePickerQtl").Value = DateTime.Now.AddSeconds(-1);
       string id = Samples.Send(Samples.Invoice(Samples.Number()), ManageInvoiceOperationType.CREATE, false);
-      Forms.Get<DateTimePicker>(main, "IgDateTimePickerUtl").Value = DateTime.Now.AddDays(1);
+      Forms.Get<DateTimePicker>(main, "IgDateTimePickerQtl").Value = DateTime.Now.AddDays(1);
       Forms.Click(main, "Button17");
       Assert.Equal("1", Text("qtlCurrentpageTextBox"));
       Assert.Contains(((TransactionType[])Forms.Get<DataGridView>(main, "dataGridView1").DataSource), t => t.transactionId == id);

@@ -88,7 +88,7 @@ namespace teszt_c
     internal Label label23;
     internal Label label24;
     internal DateTimePicker TolDateTimePickerQtl;
-    internal DateTimePicker IgDateTimePickerUtl;
+    internal DateTimePicker IgDateTimePickerQtl;
     internal Label label25;
     internal Label label26;
     internal NumericUpDown IndexNumericUpDown3;
@@ -148,28 +148,6 @@ namespace teszt_c
     }
 
     private void button6_Click(object sender, System.EventArgs e)
-    {
-      xmlFileTextBox.Text = "";
-      if (radioButton1.Checked)
-      {
-        openFileDialog1.Filter = "XML fájlok|*.xml";
-        openFileDialog1.Title = "XML fájl";
-        if (openFileDialog1.ShowDialog() == DialogResult.OK)
-        {
-          xmlFileTextBox.Text = openFileDialog1.FileName;
-        }
-      }
-      else
-      {
-        folderBrowserDialog1.Description = "Válassza ki az XML fájlok könyvtárát";
-        folderBrowserDialog1.ShowNewFolderButton = false;
-        if (folderBrowserDialog1.ShowDialog() == DialogResult.OK)
-        {
-          xmlFileTextBox.Text = folderBrowserDialog1.SelectedPath;
-        }
-      }
-    }
-    private void button8_Click(object sender, System.EventArgs e)
     {
       xmlFileTextBox.Text = "";
       if (radioButton1.Checked)
@@ -470,7 +448,7 @@ namespace teszt_c
       // 2020-11-11 15:40 becomes 2020-11-11.
       request.AddParam("mandatoryQueryParams.invoiceIssueDate.dateFrom", tolDateTimePicker.Value.ToString("yyyy-MM-dd"), null);
       request.AddParam("mandatoryQueryParams.invoiceIssueDate.dateTo", igDateTimePicker.Value.ToString("yyyy-MM-dd"), null);
-      request.AddParam("additionalQueryParams.paymentMethod", 0.ToString(), null);
+      request.AddParam("additionalQueryParams.paymentMethod", PaymentMethodType.TRANSFER.ToString(), null);
       request.AddParam("additionalQueryParams.currency", "HUF", null);
       request.AddParam("relationalQueryParams.invoiceDelivery", "2020-01-15", QueryOperatorType.EQ.ToString());
       request.AddParam("relationalQueryParams.invoiceNetAmountHUF", "200000", QueryOperatorType.GTE.ToString());
@@ -502,14 +480,14 @@ namespace teszt_c
       }
     }
     /// <summary>
-    /// Lists transactions by insert time. TolDateTimePickerQtl is the start and IgDateTimePickerUtl
+    /// Lists transactions by insert time. TolDateTimePickerQtl is the start and IgDateTimePickerQtl
     /// is the end.
     /// </summary>
     private void queryTransactionList()
     {
       SzlaQueryTransactionList request = new SzlaQueryTransactionList();
       request.page = (int)IndexNumericUpDown3.Value;
-      DateTime igdt = IgDateTimePickerUtl.Value;
+      DateTime igdt = IgDateTimePickerQtl.Value;
       DateTime todt = TolDateTimePickerQtl.Value;
       // The round trip through a string with millisecond precision drops any finer ticks.
       // SpecifyKind then labels the picker's local clock time as UTC without shifting it. For
@@ -570,7 +548,6 @@ namespace teszt_c
           if (request.InvoiceStatus.result.message != null) textBox2.Text = request.InvoiceStatus.result.message;
           if (request.InvoiceStatus.processingResults != null)
           {
-            textBox2.Text = request.InvoiceStatus.result.message ?? textBox2.Text;
             dataGridView1.DataSource = request.getProcessingResultArray();
           }
         }
@@ -588,14 +565,11 @@ namespace teszt_c
       }
       if (TrackingCheckBox.Checked)
       {
-        if (TrackingCheckBox.Checked)
+        // Nothing is mailed when no attachment was collected.
+        if (attachments.Count > 0)
         {
-          // Nothing is mailed when no attachment was collected.
-          if (attachments.Count > 0)
-          {
-            MessageBox.Show(attachments.Count.ToString() + " csatolmány küldése");
-            SendMail(attachments);
-          };
+          MessageBox.Show(attachments.Count.ToString() + " csatolmány küldése");
+          SendMail(attachments);
         }
       }
 
@@ -718,11 +692,6 @@ namespace teszt_c
       UIUtils.FileViewer(xmlFileTextBox.Text);
     }
 
-    private void RadioButton3_CheckedChanged(object sender, EventArgs e)
-    {
-
-    }
-
     private void invoiceButton_Click(object sender, EventArgs e)
     {
       // Opens the file written by the last successful queryInvoiceData.
@@ -833,7 +802,7 @@ namespace teszt_c
       this.label23 = new System.Windows.Forms.Label();
       this.label24 = new System.Windows.Forms.Label();
       this.TolDateTimePickerQtl = new System.Windows.Forms.DateTimePicker();
-      this.IgDateTimePickerUtl = new System.Windows.Forms.DateTimePicker();
+      this.IgDateTimePickerQtl = new System.Windows.Forms.DateTimePicker();
       this.label25 = new System.Windows.Forms.Label();
       this.label26 = new System.Windows.Forms.Label();
       this.IndexNumericUpDown3 = new System.Windows.Forms.NumericUpDown();
@@ -1044,7 +1013,7 @@ namespace teszt_c
       this.button6.TabIndex = 19;
       this.button6.Text = "...";
       this.button6.UseVisualStyleBackColor = true;
-      this.button6.Click += new System.EventHandler(this.button8_Click);
+      this.button6.Click += new System.EventHandler(this.button6_Click);
       // 
       // xmlFileTextBox
       // 
@@ -1557,7 +1526,7 @@ namespace teszt_c
       this.TabPage_tl.Controls.Add(this.label23);
       this.TabPage_tl.Controls.Add(this.label24);
       this.TabPage_tl.Controls.Add(this.TolDateTimePickerQtl);
-      this.TabPage_tl.Controls.Add(this.IgDateTimePickerUtl);
+      this.TabPage_tl.Controls.Add(this.IgDateTimePickerQtl);
       this.TabPage_tl.Controls.Add(this.label25);
       this.TabPage_tl.Controls.Add(this.label26);
       this.TabPage_tl.Controls.Add(this.IndexNumericUpDown3);
@@ -1612,12 +1581,12 @@ namespace teszt_c
       this.TolDateTimePickerQtl.Size = new System.Drawing.Size(130, 20);
       this.TolDateTimePickerQtl.TabIndex = 57;
       // 
-      // IgDateTimePickerUtl
+      // IgDateTimePickerQtl
       // 
-      this.IgDateTimePickerUtl.Location = new System.Drawing.Point(223, 54);
-      this.IgDateTimePickerUtl.Name = "IgDateTimePickerUtl";
-      this.IgDateTimePickerUtl.Size = new System.Drawing.Size(130, 20);
-      this.IgDateTimePickerUtl.TabIndex = 56;
+      this.IgDateTimePickerQtl.Location = new System.Drawing.Point(223, 54);
+      this.IgDateTimePickerQtl.Name = "IgDateTimePickerQtl";
+      this.IgDateTimePickerQtl.Size = new System.Drawing.Size(130, 20);
+      this.IgDateTimePickerQtl.TabIndex = 56;
       // 
       // label25
       // 
