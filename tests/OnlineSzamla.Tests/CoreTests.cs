@@ -9,7 +9,7 @@ using Xunit;
 
 namespace OnlineSzamla.Tests
 {
-  /// <summary>The rules of the core library that the jobs rest on.</summary>
+  /// <summary>The rules of the core library that the program and the dialogs rest on.</summary>
   public class CoreTests : IDisposable
   {
     private static readonly XNamespace data = Ns.Data;

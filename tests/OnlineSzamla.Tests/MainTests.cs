@@ -7,7 +7,7 @@ using Xunit;
 
 namespace OnlineSzamla.Tests
 {
-  /// <summary>The program's jobs, tab by tab, through Main's own handlers against the stand-ins.</summary>
+  /// <summary>The program's operations, tab by tab, through Main's own handlers against the stand-ins.</summary>
   public class MainTests : IDisposable
   {
     private readonly teszt_c.Main main = new teszt_c.Main();

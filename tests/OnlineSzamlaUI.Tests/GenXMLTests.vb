@@ -1,5 +1,5 @@
 ''' <summary>
-''' frmGenXML's workflow (job 12) as the example opens it, against the stand-ins.
+''' frmGenXML's workflow as the example opens it, against the stand-ins.
 ''' </summary>
 Public Class GenXMLTests
     Inherits FormTests

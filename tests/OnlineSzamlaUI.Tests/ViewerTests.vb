@@ -1,5 +1,5 @@
 ''' <summary>
-''' frmViewer, frmQueryParams and UIUtils (jobs 10, 11 and 13) as the example opens them.
+''' frmViewer, frmQueryParams and UIUtils as the example opens them.
 ''' </summary>
 Public Class ViewerTests
     Inherits FormTests
