@@ -534,8 +534,6 @@ Public Class frmGenXML
     ''' Számlalekérdezés potenciálisan hosszú ideig tart
     ''' </summary>
     Private Sub queryInvoiceStatus(ByVal tranzakcioID As String)
-        Dim userMessagesList As New List(Of String)
-
         Try
             Dim szlaClass As New SzlaQueryTransactionStatus
             szlaClass.SetTransactionID(tranzakcioID)
@@ -553,16 +551,6 @@ Public Class frmGenXML
                 xml = XDocument.Parse(szlaClass.response)
                 RichTextBox4.Text = xml.ToString
 
-                ' Válasz feldolgozása
-                If szlaClass.InvoiceStatus.result.funcCode = FunctionCodeType.OK Then
-                    If szlaClass.InvoiceStatus.result.message IsNot Nothing Then
-                    End If
-
-                    If szlaClass.InvoiceStatus.processingResults IsNot Nothing Then
-                    End If
-
-                End If
-
                 ' This return keeps the error response from being shown when a normal response
                 ' arrived.
                 Return
@@ -573,8 +561,6 @@ Public Class frmGenXML
             RichTextBox4.Text = xml.ToString
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Helyi hibaüzenet InvoiceQueryRequest", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Finally
-
         End Try
     End Sub
 

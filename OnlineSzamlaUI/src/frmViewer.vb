@@ -134,8 +134,6 @@ Public Class frmViewer
             Dim dup As Boolean = (From c As System.Data.DataRow In dt Where c.Field(Of String)("QualifyedPath").Equals(nodepath)).Count > 0
             If Not dup Then
                 dt.Rows.Add(nodepath, "")
-            Else
-
             End If
             nodepath = String.Empty
         Else
@@ -280,10 +278,6 @@ Public Class frmViewer
             'get the complexType definition
             Dim ComplexElement As XmlSchemaComplexType
             ComplexElement = elem.ElementSchemaType
-
-            'loop thru all the attributes for this complexType
-            For Each att As DictionaryEntry In ComplexElement.AttributeUses
-            Next
 
             'add the element node to the tree
             Dim tnElement As New TreeNode(elem.Name)
@@ -610,8 +604,6 @@ Public Class frmViewer
             Dim dup As Boolean = (From c As System.Data.DataRow In dt Where c.Field(Of String)("QualifyedPath").Equals(nodepath)).Count > 0
             If Not dup Then
                 dt.Rows.Add(nodepath, "")
-            Else
-
             End If
             nodepath = String.Empty
 

@@ -337,12 +337,6 @@ namespace teszt_c
         richTextBox2.Text = t.ToString();
         qiCurrentPageTextBox.Text = request.currentPage.ToString();
         qiAvailablePageTextBox.Text = request.availablePage.ToString();
-        if (request.availablePage > 0)
-        {
-          if (request.invoiceChainElement != null)
-          {
-          }
-        }
       }
       else
       {
