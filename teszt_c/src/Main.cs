@@ -113,7 +113,6 @@ namespace teszt_c
 		string version = "Verzió:3.11";
 		string creator = "VALVATRA";
 		string created = "2020.11.11";
-		List<Param> dparam = new List<Param>();
 		private System.ComponentModel.IContainer components = null;
 
 
@@ -568,14 +567,10 @@ namespace teszt_c
       }
 
     }
-    /// <summary>
-    /// The tax number is read from textBox4 directly. Every call site passes that same text, so the
-    /// parameter and the box always agree.
-    /// </summary>
     private void queryTaxPayer(string taxNumber)
     {
       SzlaQueryTaxpayer request = new SzlaQueryTaxpayer();
-      request.SetTaxNumber(textBox4.Text);
+      request.SetTaxNumber(taxNumber);
       string xml = request.GenXML();
       XDocument req = XDocument.Parse(xml);
       richTextBox1.Text = req.ToString();
