@@ -16,7 +16,6 @@ Public Class frmGenXML
     Private ds As New DataSet
     Private m_id As Integer = 0
     Private currentszla As New OnlineSzamla.InvoiceData
-    Private settings As OnlineSzamla.AppSettings
     Private datapath As String = String.Empty
 
     ''' <summary>
@@ -29,8 +28,6 @@ Public Class frmGenXML
         CSV     ' CSV adatforrás
         XML     ' XML formátumban érkező adatforrás
     End Enum
-
-    Private _SQLconnection As SqlConnection
 
     Private _invoiceDataSource As InvoiceDataSourceType
 

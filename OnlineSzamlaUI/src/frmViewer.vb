@@ -7,7 +7,6 @@ Imports System.Text
 Public Class frmViewer
     Private nodepath As String = String.Empty
     Private dt As New DataTable
-    Private sb As New StringBuilder
     Private m_OldSelectNode As TreeNode
     Dim dictnamefield As String = String.Empty
 
