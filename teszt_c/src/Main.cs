@@ -640,7 +640,7 @@ namespace teszt_c
     /// Switching tabs clears both XML panes so output from another operation does not linger. The
     /// Version tab reuses the request pane to show Utils.History.
     /// </summary>
-    private void tabControl1_SelectedIndexChanged(object sender, EventArgs e)
+    private void tabControlMain_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			richTextBox1.Text = "";
 			richTextBox2.Text = "";
@@ -909,7 +909,7 @@ namespace teszt_c
       this.tabControlMain.SelectedIndex = 0;
       this.tabControlMain.Size = new System.Drawing.Size(1178, 129);
       this.tabControlMain.TabIndex = 3;
-      this.tabControlMain.SelectedIndexChanged += new System.EventHandler(this.tabControl1_SelectedIndexChanged);
+      this.tabControlMain.SelectedIndexChanged += new System.EventHandler(this.tabControlMain_SelectedIndexChanged);
       // 
       // tabPage_ma_mi
       // 
