@@ -286,15 +286,7 @@ Public Class frmGenXML
         DataAdapter.Fill(dtAfa)
 
         ' Adatbázis feltöltése.
-        ds.Tables.Add(dtSzamla)
-        ds.Tables.Add(dtTetel)
-        ds.Tables.Add(dtAfa)
-
-        DataGridView1.DataSource = dtSzamla
-        DataGridView2.DataSource = dtTetel
-        DataGridView3.DataSource = dtAfa
-
-        GeneralButton.Enabled = SzotarComboBox.Items.Count > 0
+        ShowInvoiceTables()
     End Sub
 
     ''' <summary>
